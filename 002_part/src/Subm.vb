@@ -51,7 +51,7 @@ Module Subm
         "SetupDiGetDeviceRegistryPropertyA" (ByVal DeviceInfoSet As Int32, ByRef _
             DeviceInfoData As SP_DEVINFO_DATA, ByVal Property1 As Int32,
             ByRef PropertyRegDataType As Int32, ByVal PropertyBuffer _
-            As Int32, ByVal PropertyBufferSize As Int32, ByRef _
+            As IntPtr, ByVal PropertyBufferSize As Int32, ByRef _
                 RequiredSize As Int32) As Int32
 
 
@@ -112,7 +112,7 @@ Module Subm
         ' buffer size.
         Dim dbuf(BufLen) As Byte
         Dim bRet As Boolean = False
-        Dim buf32 As Int32
+        Dim buf32 As IntPtr
         Dim BufRet As Int32
         Dim DevData As SP_DEVINFO_DATA
         Dim ret As Boolean
@@ -126,7 +126,7 @@ Module Subm
         End If
         ' The array is pinned so the native call can write into it without the collector moving
         ' it.
-        buf32 = GCHandle.Alloc(dbuf, GCHandleType.Pinned).AddrOfPinnedObject.ToInt32
+        buf32 = GCHandle.Alloc(dbuf, GCHandleType.Pinned).AddrOfPinnedObject
         ret = SetupDiGetDeviceRegistryProperty(DevInfo, DevData, _
                                                1, BufRet, buf32, BufLen, BufLen)
         If ret = True Then
