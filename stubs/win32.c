@@ -48,12 +48,16 @@ static char *trim(char *s)
     return s;
 }
 
-/* Reads one line of an INI file into buf: 1 for a [section] header, 2 for key=value, 0 else. */
-static int parse_line(const char *line, size_t len, char *buf, char **name, char **value)
+/* Reads the line at *line into buf and moves *line past it: 1 for a [section] header, 2 for
+   key=value, 0 else. */
+static int next_line(char **line, char *buf, char **name, char **value)
 {
-    memcpy(buf, line, len);
+    char *end = strchr(*line, '\n'), *s, *c;
+    size_t len = end ? (size_t)(end - *line) + 1 : strlen(*line);
+    memcpy(buf, *line, len);
     buf[len] = 0;
-    char *s = trim(buf), *c;
+    *line += len;
+    s = trim(buf);
     if (*s == '[' && (c = strchr(s, ']'))) { *c = 0; *name = trim(s + 1); return 1; }
     if (*s == ';' || !(c = strchr(s, '='))) return 0;
     *c = 0;
@@ -65,23 +69,21 @@ static int parse_line(const char *line, size_t len, char *buf, char **name, char
 int GetPrivateProfileStringA(const char *section, const char *key, const char *def,
                              char *out, int size, const char *file)
 {
-    char *path = unix_path(file), *text = read_all(path), *line, *next, *name, *value;
-    char *found = strdup(def ? def : "");
+    char *path = unix_path(file), *text = read_all(path), *line = text, *name, *value;
+    char *buf = malloc(text ? strlen(text) + 1 : 1);
+    const char *found = def ? def : "";
     int in_section = 0, n = 0;
-    for (line = text; text && *line; line = next) {
-        next = strchr(line, '\n');
-        next = next ? next + 1 : line + strlen(line);
-        char buf[next - line + 1];
-        int kind = parse_line(line, next - line, buf, &name, &value);
+    while (line && *line) {
+        int kind = next_line(&line, buf, &name, &value);
         if (kind == 1) in_section = !strcasecmp(name, section);
-        else if (kind == 2 && in_section && !strcasecmp(name, key)) { free(found); found = strdup(value); break; }
+        else if (kind == 2 && in_section && !strcasecmp(name, key)) { found = value; break; }
     }
     if (size > 0) {
         n = strlen(found) < (size_t)size ? (int)strlen(found) : size - 1;
         memcpy(out, found, n);
         out[n] = 0;
     }
-    free(found);
+    free(buf);
     free(text);
     free(path);
     return n;
@@ -89,16 +91,15 @@ int GetPrivateProfileStringA(const char *section, const char *key, const char *d
 
 int WritePrivateProfileStringA(const char *section, const char *key, const char *value, const char *file)
 {
-    char *path = unix_path(file), *text = read_all(path), *line, *next, *name, *v;
+    char *path = unix_path(file), *text = read_all(path), *line = text, *start, *name, *v;
     FILE *f = fopen(path, "w");
     free(path);
     if (!f) { free(text); last_error = ERROR_FILE_NOT_FOUND; return 0; }
+    char *buf = malloc(text ? strlen(text) + 1 : 1);
     int in_section = 0, seen = 0, done = 0;
-    for (line = text; text && *line; line = next) {
-        next = strchr(line, '\n');
-        next = next ? next + 1 : line + strlen(line);
-        char buf[next - line + 1];
-        int kind = parse_line(line, next - line, buf, &name, &v);
+    while (line && *line) {
+        start = line;
+        int kind = next_line(&line, buf, &name, &v);
         if (kind == 1) {
             if (in_section && !done) { fprintf(f, "%s=%s\n", key, value); done = 1; }
             in_section = !strcasecmp(name, section);
@@ -108,12 +109,13 @@ int WritePrivateProfileStringA(const char *section, const char *key, const char 
             done = 1;
             continue;
         }
-        fwrite(line, 1, next - line, f);
-        if (next[-1] != '\n') fputc('\n', f);
+        fwrite(start, 1, line - start, f);
+        if (line[-1] != '\n') fputc('\n', f);
     }
     if (!seen) fprintf(f, "[%s]\n", section);
     if (!done) fprintf(f, "%s=%s\n", key, value);
     fclose(f);
+    free(buf);
     free(text);
     return 1;
 }

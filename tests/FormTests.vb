@@ -1,13 +1,10 @@
-Imports System.Diagnostics
-Imports System.Threading
-
 ' Runs the built program from a fresh folder of components, with the regsvr32 stand-in on PATH,
 ' and drives its window with xdotool under the X display that the test run has.
 Public Class FormTests
     Private ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../.."))
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private ReadOnly List As String = Folder & ".list"
-    Private ReadOnly Components As String() = {"a.dll", "b c.ocx", "c.ocx"}
+    Private ReadOnly Components As String() = {"a.dll", "b c.ocx", "c.ocx"}.Select(Function(name) Path.Combine(Folder, name)).ToArray()
 
     Public Sub New()
         Dim built = Path.Combine(Root, "001_WindowsApplication1/src/bin", New DirectoryInfo(AppContext.BaseDirectory).Parent.Name, "net48")
@@ -15,10 +12,10 @@ Public Class FormTests
         For Each file In Directory.GetFiles(built)
             IO.File.Copy(file, Path.Combine(Folder, Path.GetFileName(file)))
         Next
-        For Each name In Components
-            IO.File.WriteAllText(Path.Combine(Folder, name), "")
+        For Each component In Components
+            IO.File.WriteAllText(component, "")
         Next
-        IO.File.WriteAllLines(List, Components.Select(Function(name) Path.Combine(Folder, name)))
+        IO.File.WriteAllLines(List, Components)
     End Sub
 
     Private Function Xdotool(arguments As String) As String
@@ -77,7 +74,7 @@ Public Class FormTests
     Public Sub UninstallWithNoLeavesTheListAndTheFiles()
         Dim before = Directory.GetFiles(Folder)
         Run("卸载", "No")
-        Assert.Equal(Components.Select(Function(name) Path.Combine(Folder, name)), IO.File.ReadAllLines(List))
+        Assert.Equal(Components, IO.File.ReadAllLines(List))
         Assert.Equal(before, Directory.GetFiles(Folder))
     End Sub
 End Class

@@ -1,6 +1,3 @@
-Imports 摄像头
-Imports System.Windows.Forms
-
 Public Class SubmTests
     Private Function TempFile(Optional text As String = "") As String
         Dim name = Path.GetTempFileName()

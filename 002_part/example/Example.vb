@@ -1,5 +1,3 @@
-Imports 摄像头
-
 ' Calls Subm as a program would: an INI value written and read back, then every camera's ID.
 Module Example
     Sub Main()
