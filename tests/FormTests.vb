@@ -18,21 +18,21 @@ Public Class FormTests
         IO.File.WriteAllLines(List, Components)
     End Sub
 
-    Private Function Xdotool(arguments As String) As String
-        Dim start As New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8}
+    Private Function Output(command As String, arguments As String) As String
+        Dim start As New ProcessStartInfo(command, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8}
         Using process = Diagnostics.Process.Start(start)
-            Dim output = process.StandardOutput.ReadToEnd()
+            Dim text = process.StandardOutput.ReadToEnd()
             process.WaitForExit()
-            Return output
+            Return text
         End Using
     End Function
 
     ' Waits for a shown window with that name (a form, a button) and clicks into it.
     Private Sub Click(name As String)
         For tries = 1 To 150
-            For Each id In Xdotool("search --onlyvisible --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
-                If Xdotool("getwindowname " & id).Trim() = name Then
-                    Xdotool("mousemove --window " & id & " 10 10 click 1")
+            For Each id In Output("xdotool", "search --onlyvisible --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                If Output("xdotool", "getwindowname " & id).Trim() = name Then
+                    Output("xdotool", "mousemove --window " & id & " 10 10 click 1")
                     Return
                 End If
             Next
@@ -54,6 +54,10 @@ Public Class FormTests
             Next
             Assert.True(program.WaitForExit(30000))
         End Using
+        ' Shell does not wait: let the stand-in's runs, whose command lines name the folder, end.
+        While Output("pgrep", "-f " & Folder) <> ""
+            Thread.Sleep(100)
+        End While
     End Sub
 
     <Fact>
