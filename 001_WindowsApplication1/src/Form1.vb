@@ -37,7 +37,7 @@ Public Class Form1
         If MsgBox("是否卸载所有文件？", vbQuestion + vbYesNo) = vbYes Then
             For Each filestr In coll
                 Try
-                    Shell("regsvr32 """ & filestr & """ -s -u")
+                    Shell("regsvr32 """ & filestr & """ -s -u", AppWinStyle.MinimizedFocus, True)
                     My.Computer.FileSystem.DeleteFile(filestr)
                 Catch ex As Exception
 
