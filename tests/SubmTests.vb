@@ -35,8 +35,8 @@ Public Class SubmTests
     <Fact>
     Public Sub CamerasComeBackByIndexUntilThereIsNone()
         Devices("USB\VID_046D&PID_0825" & vbLf & "USB\VID_0C45&PID_6366" & vbLf)
-        Assert.StartsWith("USB\VID_046D&PID_0825" & Chr(0), GetCamID(0))
-        Assert.StartsWith("USB\VID_0C45&PID_6366" & Chr(0), GetCamID(1))
+        Assert.Equal("USB\VID_046D&PID_0825", GetCamID(0))
+        Assert.Equal("USB\VID_0C45&PID_6366", GetCamID(1))
         Assert.Equal("", GetCamID(2))
     End Sub
 

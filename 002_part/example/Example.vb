@@ -7,7 +7,7 @@ Module Example
         Dim index As Integer = 0
         Dim id As String = GetCamID(index)
         While id <> ""
-            Console.WriteLine("camera " & index & ": " & id.TrimEnd(Chr(0)))
+            Console.WriteLine("camera " & index & ": " & id)
             index += 1
             id = GetCamID(index)
         End While

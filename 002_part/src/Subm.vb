@@ -130,8 +130,8 @@ Module Subm
         ret = SetupDiGetDeviceRegistryProperty(DevInfo, DevData, _
                                                1, BufRet, buf32, BufLen, BufLen)
         If ret = True Then
-            ' The whole buffer is decoded, so text also carries the zero bytes after the name.
-            text = System.Text.Encoding.Default.GetString(dbuf)
+            ' The buffer holds zero-ended IDs; text keeps the first, without the zero bytes after it.
+            text = System.Text.Encoding.Default.GetString(dbuf).Split(Chr(0))(0)
         Else
             ' An invalid-data failure still counts as success, with text left empty.
             If GetLastError = ERROR_INVALID_DATA Then
