@@ -18,7 +18,7 @@ Module Subm
 
     ' //  GUID structure
 
-    Private Structure GUID1
+    Private Structure GUID
         Dim Data1 As Integer
         Dim Data2 As UShort
         Dim Data3 As UShort
@@ -33,16 +33,16 @@ Module Subm
     End Structure
     ' //  GUID to use for device classes
 
-    Private GUID_DEVCLASS_IMAGE As GUID1
+    Private GUID_DEVCLASS_IMAGE As GUID
 
     Private Structure SP_DEVINFO_DATA
         Dim cbSize As Int32
-        Dim ClassGUID1 As GUID1
+        Dim ClassGUID As GUID
         Dim DevInst As Int32
         Dim Reserved As Int32
     End Structure
     Private Declare Function SetupDiGetClassDevs Lib "setupapi.dll" Alias _
-        "SetupDiGetClassDevsA" (ByRef ClassGUID1 As GUID1, ByVal Enumerator _
+        "SetupDiGetClassDevsA" (ByRef ClassGUID As GUID, ByVal Enumerator _
             As Int32, ByVal HwndParent As Int32, ByVal Flags As Int32) As Int32
     Private Declare Function SetupDiEnumDeviceInfo Lib "setupapi.dll" (ByVal _
         DeviceInfoSet As Int32, ByVal MemberIndex As Int32, ByRef _
