@@ -112,8 +112,8 @@ Module Subm
         ' buffer size.
         Dim dbuf(BufLen) As Byte
         Dim bRet As Boolean = False
-        Dim buf32 As IntPtr
-        Dim BufRet As Int32
+        Dim BufPtr As IntPtr
+        Dim RegDataType As Int32
         Dim DevData As SP_DEVINFO_DATA
         Dim ret As Boolean
         text = ""
@@ -126,9 +126,9 @@ Module Subm
         End If
         ' The array is pinned so the native call can write into it without the collector moving
         ' it.
-        buf32 = GCHandle.Alloc(dbuf, GCHandleType.Pinned).AddrOfPinnedObject
+        BufPtr = GCHandle.Alloc(dbuf, GCHandleType.Pinned).AddrOfPinnedObject
         ret = SetupDiGetDeviceRegistryProperty(DevInfo, DevData, _
-                                               1, BufRet, buf32, BufLen, BufLen)
+                                               1, RegDataType, BufPtr, BufLen, BufLen)
         If ret = True Then
             ' The buffer holds zero-ended IDs; text keeps the first, without the zero bytes after it.
             text = System.Text.Encoding.Default.GetString(dbuf).Split(Chr(0))(0)
