@@ -84,7 +84,7 @@ Module Subm
                             Optional ByVal DefString As String = "", Optional ByVal ini As String = "") As String
         Dim ReturnString As String
         Dim ValStr As String = New String(Chr(0), 1024)
-        Dim K As Int16
+        Dim K As Integer
         If ini = "" Then ini = IniFile
         GetPrivateProfileString(SectionName, KeyWord, DefString, ValStr, 1024, ini)
         ' K is the 1-based position of the first null. For "abc", K is 4 and three characters are
@@ -141,7 +141,7 @@ Module Subm
             End If
         End If
         bRet = True
-        Return (bRet)
+        Return bRet
     End Function
     Public Function GetCamID(ByVal index As Integer) As String
         ' //  DECLARE_GUID(GUID_DEVCLASS_IMAGE, 0x6bdd1fc6L, 0x810f, 0x11d0,
@@ -169,10 +169,9 @@ Module Subm
         If DevClassImage = -1 Then
             Return Text
         Else
-            Dim bRes As Boolean
-            bRes = GetRegistryProperty(DevClassImage, index, Text)
+            GetRegistryProperty(DevClassImage, index, Text)
             ' The list is released whether or not a device was found at this index.
-            Dim bResult As Boolean = SetupDiDestroyDeviceInfoList(DevClassImage)
+            SetupDiDestroyDeviceInfoList(DevClassImage)
         End If
         Return Text
     End Function
